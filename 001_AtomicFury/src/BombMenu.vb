@@ -74,7 +74,7 @@ Public Class BombMenu : Implements IMenu
         Next
     End Sub
 
-    Public Sub ShowMenuForPlayer(ByRef player As Player)
+    Public Sub ShowMenuForPlayer(ByRef player As Player) Implements IMenu.ShowMenuForPlayer
         If player.Inventory.SmallWarheads > 0 Then
             AllSprites(SmallWarheadButtonKey).Visible = True
             AllSprites(SmallWarheadButtonKey).Text = "Small Warhead (" & player.Inventory.SmallWarheads & ")"

@@ -53,7 +53,7 @@ Public Class CharacterSelect
         InitializeSprites()
     End Sub
 
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
         Me.Grid.Dispose()
         Me.HumanPlayerSelectedSprite.Dispose()
         Me.ComputerPlayerSelectedSprite.Dispose()

@@ -4,7 +4,7 @@ Imports SdlDotNet.Graphics.Sprites
 Imports SdlDotNet.Input
 Imports System.Drawing
 
-Public Class DeployDefenseMenu : Implements AtomicFury.IMenu
+Public Class DeployDefenseMenu : Implements IMenu
 #Region "Members"
     Private Position As Point
     Private AntiAircraftButtonKey As String = "anti aircraft"
@@ -40,13 +40,13 @@ Public Class DeployDefenseMenu : Implements AtomicFury.IMenu
         AllSprites.Add(Me.CancelButtonKey, New TextSprite("Cancel", NormalFont, Color.White, True, New Point(Position.X, Position.Y + 50)))
     End Sub
 
-    Public Sub Draw(ByRef display As SdlDotNet.Graphics.Surface) Implements AtomicFury.IMenu.Draw
+    Public Sub Draw(ByRef display As SdlDotNet.Graphics.Surface) Implements IMenu.Draw
         For Each s As Sprite In AllSprites.Values
             display.Blit(s)
         Next
     End Sub
 
-    Public Sub HandleMouseButtonUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseButtonEventArgs) Implements AtomicFury.IMenu.HandleMouseButtonUp
+    Public Sub HandleMouseButtonUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseButtonEventArgs) Implements IMenu.HandleMouseButtonUp
         For Each kvp As KeyValuePair(Of String, TextSprite) In AllSprites
             If kvp.Value.Visible And kvp.Value.IntersectsWith(e.Position) Then
                 If kvp.Key = Me.AntiAircraftButtonKey Then
@@ -60,7 +60,7 @@ Public Class DeployDefenseMenu : Implements AtomicFury.IMenu
         Next
     End Sub
 
-    Public Sub HandleMouseMotion(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseMotionEventArgs) Implements AtomicFury.IMenu.HandleMouseMotion
+    Public Sub HandleMouseMotion(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseMotionEventArgs) Implements IMenu.HandleMouseMotion
         For Each s As TextSprite In AllSprites.Values
             If s.Visible Then
                 If s.IntersectsWith(e.Position) Then
@@ -72,7 +72,7 @@ Public Class DeployDefenseMenu : Implements AtomicFury.IMenu
         Next
     End Sub
 
-    Public Sub ShowMenuForPlayer(ByRef player As Player)
+    Public Sub ShowMenuForPlayer(ByRef player As Player) Implements IMenu.ShowMenuForPlayer
         If player.Inventory.AntiAircraft > 0 Then
             AllSprites(Me.AntiAircraftButtonKey).Visible = True
             If player.AntiAircraftDeployed Then

@@ -103,7 +103,7 @@ Public Class DeployWeaponMenu
     ''' Cancel is never touched here, so it stays visible. Labels are only rewritten while the count
     ''' is above zero.
     ''' </summary>
-    Public Sub ShowMenuForPlayer(ByRef player As Player)
+    Public Sub ShowMenuForPlayer(ByRef player As Player) Implements IMenu.ShowMenuForPlayer
 
         If player.Inventory.SmallMissiles > 0 Then
             Me.AllSprites(Me.SmallMissileButtonKey).Visible = True

@@ -15,8 +15,12 @@ Public Class Explosion
     Public Event NoLongerInUse(ByRef drawable As ITemporaryDrawableEntity) Implements ITemporaryDrawableEntity.NoLongerInUse
 
     Public Sub New(ByVal position As Point)
+        Me.New(position, CommonSurfaces.Instance().ExplosionSurfaces)
+    End Sub
+
+    Protected Sub New(ByVal position As Point, ByVal frames As SurfaceCollection)
         CommonSounds.Explosion.Play()
-        ExplosionSprite = New AnimatedSprite(CommonSurfaces.Instance().ExplosionSurfaces, position)
+        ExplosionSprite = New AnimatedSprite(frames, position)
         ExplosionSprite.Animate = False
         ExplosionSprite.Animations.Loop = False
         AnimationTimer.Start()

@@ -251,8 +251,10 @@ Partial Public Class Game
     Private Sub StartNewGame(ByVal players As Player())
 
         ' Players is replaced before the Gameplay screen is built from this array. The first
-        ' element is handed in as the player who starts.
+        ' element is handed in as the player who starts, so the turn index starts there too, also
+        ' in a game begun after another.
         Me.Players = players
+        Me.CurrentPlayerTurnIndex = 0
 
         Me.DisposeOfCurrentScreen()
 

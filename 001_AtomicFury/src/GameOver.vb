@@ -19,6 +19,17 @@ Public Class GameOver
     Public Event RequestedNewGame()
     Public Event RequestedQuit()
 
+    ''' <summary>
+    ''' The winner's large avatar is drawn in the middle of the screen.
+    ''' </summary>
+    Public Sub New(ByVal players() As Player)
+        Me.Players = players
+        Me.GameWasATie = Me.CheckIfGameWasATie()
+        Me.SetWinningPlayer()
+        Me.AvatarPoint = New Point(320, 200)
+        Me.InitializeSprites()
+    End Sub
+
 #Region "Check For GameWasATie"
     ''' <summary>
     ''' Any living player overwrites the previous pick, so the last living player in array order

@@ -55,6 +55,30 @@ Public Class Gameplay
     Private WithEvents Menu As GameplayMenuContainer
 #End Region
 
+#Region "Constructor"
+    ''' <summary>
+    ''' The current player's medium avatar sits in the bottom panel beside the menu; the small
+    ''' avatars of all players stand in a row under the message box, in player order.
+    ''' </summary>
+    Public Sub New(ByVal players() As Player, ByVal currentPlayer As Player)
+        Me.Players = players
+        Me.CurrentPlayer = currentPlayer
+        Me.NormalFont = FontFactory.Plain16pt()
+        Me.TemporaryDrawableEntities = New List(Of ITemporaryDrawableEntity)
+        Me.InventoryDisplay = New InventoryDisplayPanel
+
+        Me.CurrentPlayerAvatarPosition = New Point(10, 480)
+        Me.AvatarPositions = New Point(players.Length - 1) {}
+        For i As Integer = 0 To players.Length - 1
+            Me.AvatarPositions(i) = New Point(450 + i * 55, 550)
+        Next
+
+        Me.InitializeSprites()
+        Me.InitializeUserInterface()
+        Me.SetPlayerTurn(currentPlayer)
+    End Sub
+#End Region
+
 #Region "Draw Function"
     ''' <summary>
     ''' Later blits cover earlier ones, so the background goes first and missiles and explosions go

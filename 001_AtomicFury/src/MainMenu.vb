@@ -51,11 +51,11 @@ Public Class MainMenu : Implements IScreen
         QuitGameButton.Dispose()
     End Sub
 
-    Public Sub HandleKeyboardUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.KeyboardEventArgs)
+    Public Sub HandleKeyboardUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.KeyboardEventArgs) Implements IScreen.HandleKeyboardUp
         If e.Key = Key.Escape Then RaiseEvent RequestedQuit()
     End Sub
 
-    Public Sub HandleMouseButtonUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseButtonEventArgs)
+    Public Sub HandleMouseButtonUp(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseButtonEventArgs) Implements IScreen.HandleMouseButtonUp
         If NewGameButton.IntersectsWith(e.Position) Then
             CommonSounds.Click.Play()
             RaiseEvent RequestedNewGame()
@@ -67,7 +67,7 @@ Public Class MainMenu : Implements IScreen
         End If
     End Sub
 
-    Public Sub HandleMouseMotion(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseMotionEventArgs)
+    Public Sub HandleMouseMotion(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseMotionEventArgs) Implements IScreen.HandleMouseMotion
         NewGameButton.Frame = 0
         QuitGameButton.Frame = 0
         If NewGameButton.IntersectsWith(e.Position) Then

@@ -97,7 +97,7 @@ Public Class StartMenu
     ''' Build and Propaganda are never touched here, so they stay visible. Call this again whenever
     ''' the player's abilities change.
     ''' </summary>
-    Public Sub ShowMenuForPlayer(ByRef player As Player)
+    Public Sub ShowMenuForPlayer(ByRef player As Player) Implements IMenu.ShowMenuForPlayer
         If player.CanDeployWeapon() Then
             AllSprites(DeployWeaponButtonKey).Visible = True
         Else

@@ -101,6 +101,15 @@ Public Class Cursor
 
 #Region "Methods"
 
+    ''' <summary>
+    ''' Starts on the standard pointer, matching the default Status.
+    ''' </summary>
+    Private Sub New()
+        StandardPointerSurface = New Surface("Resources\images\cursor\pointer.png")
+        TargetPointerSurface = New Surface("Resources\images\cursor\target.png")
+        CursorSprite = New Sprite(StandardPointerSurface)
+    End Sub
+
     Public Sub Draw(ByRef display As Surface)
         display.Blit(CursorSprite, Me.Position)
     End Sub
