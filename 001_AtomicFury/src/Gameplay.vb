@@ -57,8 +57,8 @@ Public Class Gameplay
 
 #Region "Constructor"
     ''' <summary>
-    ''' The current player's medium avatar sits in the bottom panel beside the menu; the small
-    ''' avatars of all players stand in a row under the message box, in player order.
+    ''' The current player's medium avatar sits in the bottom panel beside the menu; each player's
+    ''' small avatar stands beside that player's command center, in player order.
     ''' </summary>
     Public Sub New(ByVal players() As Player, ByVal currentPlayer As Player)
         Me.Players = players
@@ -68,10 +68,7 @@ Public Class Gameplay
         Me.InventoryDisplay = New InventoryDisplayPanel
 
         Me.CurrentPlayerAvatarPosition = New Point(10, 480)
-        Me.AvatarPositions = New Point(players.Length - 1) {}
-        For i As Integer = 0 To players.Length - 1
-            Me.AvatarPositions(i) = New Point(450 + i * 55, 550)
-        Next
+        Me.AvatarPositions = New Point() {New Point(360, 195), New Point(10, 10), New Point(680, 120), New Point(700, 385), New Point(115, 385)}
 
         Me.InitializeSprites()
         Me.InitializeUserInterface()

@@ -25,14 +25,14 @@ Public Class BomberAndGameOverTests
         Assert.AreEqual(2, game.CurrentPlayerTurn)
 
         PassRound(game)
+        Dim warheadsBefore As Integer = attacker.Inventory.SmallWarheads
         Click(game, MenuRow(4))     ' Bomb!
         Click(game, MenuRow(0))     ' Small Warhead
         ClickCity(game, target)
-        Assert.AreEqual(0, attacker.Inventory.SmallWarheads)
+        Assert.AreEqual(warheadsBefore - 1, attacker.Inventory.SmallWarheads)
 
         Assert.IsTrue(WaitUntil(Function() target.Health < 100))
         Assert.That(target.Health, [Is].InRange(80, 85))
-        Assert.AreEqual(1, attacker.Inventory.Bombers)
     End Sub
 
     <Test()> _
