@@ -56,7 +56,11 @@ Module AtomicFury
         While CurrentGame.State <> GameState.Quit 'Not quit event
 
             'poll for mouse and key events
-            PollEvents()
+            ' A computer's turn runs on a timer thread and locks the Game too, so it never changes the
+            ' game while its events are handled or its screen is drawn.
+            SyncLock CurrentGame
+                PollEvents()
+            End SyncLock
 
             ' The cursor position is read after polling so the drawn cursor matches the newest
             ' mouse state.
@@ -75,7 +79,9 @@ Module AtomicFury
 
     Private Sub UpdateScreen()
         'draw game surface
-        CurrentGame.ScreenToDisplay.Draw(Display)
+        SyncLock CurrentGame
+            CurrentGame.ScreenToDisplay.Draw(Display)
+        End SyncLock
 
         'last draw cursor
         Cursor.Instance.Draw(Display)

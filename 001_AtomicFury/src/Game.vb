@@ -560,9 +560,12 @@ Partial Public Class Game
     Private Sub AITimer_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles AITimer.Elapsed
 
         ' Stopped before the turn is played because the timer repeats by default. EndTurn starts
-        ' it again when the next player is a computer.
-        AITimer.Stop()
-        ComputerTurn()
+        ' it again when the next player is a computer. The game loop holds this Game while it
+        ' handles events and draws, so the turn waits for both.
+        SyncLock Me
+            AITimer.Stop()
+            ComputerTurn()
+        End SyncLock
 
     End Sub
 

@@ -140,6 +140,11 @@ Public Class GameplayTests
         Dim game As Game = StartGame(firstPlayerIsComputer:=True)
         Assert.AreEqual(1, game.CurrentPlayerTurn)
 
+        ' The game loop holds the Game while it draws; the computer's turn waits for it.
+        SyncLock game
+            Threading.Thread.Sleep(2500)
+            Assert.AreEqual(1, game.CurrentPlayerTurn)
+        End SyncLock
         Assert.IsTrue(WaitUntil(Function() game.CurrentPlayerTurn = 2, 5))
     End Sub
 
