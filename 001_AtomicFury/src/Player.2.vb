@@ -170,15 +170,15 @@ Public Class Player
         End If
     End Function
     ''' <summary>
-    ''' Uses the same CanFire checks, so the result also depends on the deployed missile type; the
-    ''' checks stop at Large, so ExtraLarge is never returned.
+    ''' Counts the warheads that CanBomb counts, whatever missile is deployed; the checks stop at
+    ''' Large, so ExtraLarge is never returned.
     ''' </summary>
     Public Function BestAvailableWarheadToBomb() As MissileAndWarheadTypes
-        If CanFireLargeWarhead = True Then
+        If Inventory.LargeWarheads > 0 Then
             Return MissileAndWarheadTypes.Large
-        ElseIf CanFireMediumWarhead = True Then
+        ElseIf Inventory.MediumWarheads > 0 Then
             Return MissileAndWarheadTypes.Medium
-        ElseIf CanFireSmallWarhead = True Then
+        ElseIf Inventory.SmallWarheads > 0 Then
             Return MissileAndWarheadTypes.Small
         Else
             Return MissileAndWarheadTypes.None

@@ -49,6 +49,8 @@ Public Class RulesTests
 
         gamePlayer.Inventory.LargeWarheads = 1
         Assert.IsTrue(gamePlayer.CanBomb)
+        ' The warhead a computer bombs with needs no deployed missile.
+        Assert.AreEqual(MissileAndWarheadTypes.Large, gamePlayer.BestAvailableWarheadToBomb)
     End Sub
 
     <Test()> _
