@@ -49,7 +49,7 @@ Public Class Bomber
 
     ''' <summary>
     ''' A 1 ms interval. System.Timers raises Elapsed on a thread-pool thread, not on the thread
-    ''' that calls Draw.
+    ''' that calls Draw, so each tick, Draw and BombTarget lock the bomber.
     ''' </summary>
     Private WithEvents timer As New Timer(1)
     Private DestinationList As New List(Of Point)
@@ -95,13 +95,15 @@ Public Class Bomber
     ''' triggers PerformBombing.
     ''' </summary>
     Public Sub BombTarget(ByVal targetPlayer As Player, ByVal targetCity As City, ByVal amountOfDamageToDo As Integer)
-        Me.CurrentTargetCity = targetCity
-        Me.CurrentTargetPlayer = targetPlayer
-        Me.CurrentAmountOfDamageToDo = amountOfDamageToDo
-        Me.DestinationList.Clear()
-        Me.CurrentDestinationIndex = 0
-        Me.DestinationList.Add(targetCity.Position)
-        Me.CurrentStatus = BomberStatus.Bombing
+        SyncLock Me
+            Me.CurrentTargetCity = targetCity
+            Me.CurrentTargetPlayer = targetPlayer
+            Me.CurrentAmountOfDamageToDo = amountOfDamageToDo
+            Me.DestinationList.Clear()
+            Me.CurrentDestinationIndex = 0
+            Me.DestinationList.Add(targetCity.Position)
+            Me.CurrentStatus = BomberStatus.Bombing
+        End SyncLock
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -110,7 +112,9 @@ Public Class Bomber
     End Sub
 
     Public Sub Draw(ByRef display As SdlDotNet.Graphics.Surface) Implements IDrawableEntity.Draw
-        display.Blit(BomberSprite, CurrentPosition)
+        SyncLock Me
+            display.Blit(BomberSprite, CurrentPosition)
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -132,36 +136,37 @@ Public Class Bomber
     End Sub
 
     Private Sub timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles timer.Elapsed
-        ' Arrival is checked before stepping, so on the same tick the step already heads for the
-        ' next waypoint.
-        If Me.HasReachedDestination() Then
-            If Me.CurrentStatus = BomberStatus.Bombing Then
-                PerformBombing()
-            Else
-                Me.MoveToNextDestination()
+        SyncLock Me
+            ' Arrival is checked before stepping, so on the same tick the step already heads for the
+            ' next waypoint.
+            If Me.HasReachedDestination() Then
+                If Me.CurrentStatus = BomberStatus.Bombing Then
+                    PerformBombing()
+                Else
+                    Me.MoveToNextDestination()
+                End If
             End If
-        End If
 
-        Dim newPoint As New Point(Me.CurrentPosition.X, Me.CurrentPosition.Y)
+            Dim newPoint As New Point(Me.CurrentPosition.X, Me.CurrentPosition.Y)
 
-        ' X is closed before Y, so each leg is L-shaped. The sprite turns only when the axis or
-        ' direction changes.
-        If (Me.CurrentPosition.X > Me.DestinationList.Item(Me.CurrentDestinationIndex).X) Then
-            CurrentOrientation = Orientation.Left
-            newPoint.X -= 1
-        ElseIf (Me.CurrentPosition.X < Me.DestinationList.Item(Me.CurrentDestinationIndex).X) Then
-            CurrentOrientation = Orientation.Right
-            newPoint.X += 1
-        ElseIf (Me.CurrentPosition.Y > Me.DestinationList.Item(Me.CurrentDestinationIndex).Y) Then
-            CurrentOrientation = Orientation.Up
-            newPoint.Y -= 1
-        ElseIf (Me.CurrentPosition.Y < Me.DestinationList.Item(Me.CurrentDestinationIndex).Y) Then
-            CurrentOrientation = Orientation.Down
-            newPoint.Y += 1
-        End If
+            ' X is closed before Y, so each leg is L-shaped. The sprite turns only when the axis or
+            ' direction changes.
+            If (Me.CurrentPosition.X > Me.DestinationList.Item(Me.CurrentDestinationIndex).X) Then
+                CurrentOrientation = Orientation.Left
+                newPoint.X -= 1
+            ElseIf (Me.CurrentPosition.X < Me.DestinationList.Item(Me.CurrentDestinationIndex).X) Then
+                CurrentOrientation = Orientation.Right
+                newPoint.X += 1
+            ElseIf (Me.CurrentPosition.Y > Me.DestinationList.Item(Me.CurrentDestinationIndex).Y) Then
+                CurrentOrientation = Orientation.Up
+                newPoint.Y -= 1
+            ElseIf (Me.CurrentPosition.Y < Me.DestinationList.Item(Me.CurrentDestinationIndex).Y) Then
+                CurrentOrientation = Orientation.Down
+                newPoint.Y += 1
+            End If
 
-        Me.CurrentPosition = newPoint
-
+            Me.CurrentPosition = newPoint
+        End SyncLock
     End Sub
 
     ''' <summary>

@@ -53,10 +53,19 @@ Public Class CharacterSelect
         InitializeSprites()
     End Sub
 
+    ''' <summary>
+    ''' The start sprite shows one of the two start surfaces. The avatars handed to players stay
+    ''' loaded for the game.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Me.Grid.Dispose()
         Me.HumanPlayerSelectedSprite.Dispose()
         Me.ComputerPlayerSelectedSprite.Dispose()
+        Me.AwaitingSelectionsSurface.Dispose()
+        Me.SelectionsCompleteSurface.Dispose()
+        For Each avatar As Avatar In Me.Avatars
+            If Array.Find(Me.Players, Function(p) p.Avatar Is avatar) Is Nothing Then avatar.Dispose()
+        Next
     End Sub
 
     Private Sub InitializePlayers()

@@ -81,21 +81,19 @@ Partial Public Class Game
 
         If Me.CurrentPlayer.CanBomb Then
 
-            ' GetRandomNumber includes its upper bound, so the target is any of the five slots, 0
-            ' to 4.
-            Dim playerIndex As Integer = RandomNumberProvider.GetRandomNumber(0, 4)
+            Dim playerIndex As Integer = Me.RandomOpponentIndex()
             Me.Bomb(CurrentPlayer, CurrentPlayer.BestAvailableWarheadToBomb, Me.Players(playerIndex).Cities.RandomCity, Players(playerIndex))
 
         ElseIf Me.CurrentPlayer.CanLaunchMissile() Then
 
-            Dim playerIndex As Integer = RandomNumberProvider.GetRandomNumber(0, 4)
+            Dim playerIndex As Integer = Me.RandomOpponentIndex()
             Me.LaunchMissile(CurrentPlayer, CurrentPlayer.BestAvailableWarheadToLaunch, Me.Players(playerIndex).Cities.RandomCity, Players(playerIndex))
 
-        ElseIf Me.CurrentPlayer.Inventory.AntiMissile > 1 And Not CurrentPlayer.AntiMissileDeployed Then
+        ElseIf Me.CurrentPlayer.Inventory.AntiMissile > 0 And Not CurrentPlayer.AntiMissileDeployed Then
 
             Me.DeployAntiMissile(Me.CurrentPlayer)
 
-        ElseIf Me.CurrentPlayer.Inventory.AntiAircraft > 1 And Not CurrentPlayer.AntiAircraftDeployed Then
+        ElseIf Me.CurrentPlayer.Inventory.AntiAircraft > 0 And Not CurrentPlayer.AntiAircraftDeployed Then
 
             Me.DeployAntiAircraft(Me.CurrentPlayer)
 
@@ -109,7 +107,7 @@ Partial Public Class Game
 
         ElseIf RandomNumberProvider.CheckIfChanceOccurs(30) Then
 
-            Dim playerIndex As Integer = RandomNumberProvider.GetRandomNumber(0, 4)
+            Dim playerIndex As Integer = Me.RandomOpponentIndex()
             Me.Propaganda(CurrentPlayer, Me.Players(playerIndex).Cities.RandomCity, Me.Players(playerIndex))
 
         Else
@@ -117,6 +115,19 @@ Partial Public Class Game
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' A living player other than the current one, picked at random. Should a hit in flight have
+    ''' left none, any of the five slots, 0 to 4, is picked, and the turn's end then ends the game.
+    ''' </summary>
+    Private Function RandomOpponentIndex() As Integer
+        Dim opponents As New List(Of Integer)
+        For index As Integer = 0 To 4
+            If index <> CurrentPlayerTurnIndex And Not Players(index).CheckIfDead Then opponents.Add(index)
+        Next
+        If opponents.Count = 0 Then Return RandomNumberProvider.GetRandomNumber(0, 4)
+        Return opponents(RandomNumberProvider.GetRandomNumber(0, opponents.Count - 1))
+    End Function
 
     ''' <summary>
     ''' Counts living players. One or zero left both end the game.
@@ -432,7 +443,7 @@ Partial Public Class Game
 
         ' Small Warheads
         If RandomNumberProvider.CheckIfChanceOccurs(20) Then
-            ' Defences arrive on about 21 in 101 turns, then split evenly between anti-missile and
+            ' Defences arrive on 20 in 100 turns, then split evenly between anti-missile and
             ' anti-aircraft.
             If RandomNumberProvider.CheckIfChanceOccurs(50) Then
                 player.Inventory.AntiMissile += numberToAdd

@@ -14,6 +14,7 @@ Public Class GameOver
     Private WinningPlayer As Player
     Private AvatarPoint As Point
     Private WinnerMessage As TextSprite
+    Private MessageFont As SdlDotNet.Graphics.Font
     Private GameWasATie As Boolean
 
     Public Event RequestedNewGame()
@@ -69,7 +70,8 @@ Public Class GameOver
         Me.NewGameButton = New SdlDotNet.Graphics.Sprites.AnimatedSprite(buttonContainer, New Point(580, 485))
         Me.NewGameButton.Animate = False
 
-        Me.WinnerMessage = New TextSprite("", New SdlDotNet.Graphics.Font("resources\fonts\Tuffy.ttf", 16), Color.White, True, New Point(200, 30))
+        Me.MessageFont = New SdlDotNet.Graphics.Font("resources\fonts\Tuffy.ttf", 16)
+        Me.WinnerMessage = New TextSprite("", Me.MessageFont, Color.White, True, New Point(200, 30))
 
         ' GameWasATie must be settled before this runs. In the non-tie branch WinningPlayer must
         ' be set, or reading PlayerNumber throws.
@@ -117,6 +119,8 @@ Public Class GameOver
 
     Public Sub Dispose() Implements System.IDisposable.Dispose
         Me.NewGameButton.Dispose()
+        Me.WinnerMessage.Dispose()
+        Me.MessageFont.Dispose()
 
         Me.Finalize()
     End Sub

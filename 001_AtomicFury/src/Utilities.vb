@@ -18,9 +18,9 @@ Public Class RandomNumberProvider
 
     Public Shared Function CheckIfChanceOccurs(ByVal percentChance As Integer) As Boolean
 
-        ' 0 to 100 is 101 values tested with <=, so a chance of p succeeds (p+1) times in 101. A
-        ' chance of 30 gives 31 in 101, and 0 still gives 1 in 101.
-        Dim randomValue As Integer = GetRandomNumber(0, 100)
+        ' 1 to 100 is 100 values tested with <=, so a chance of p succeeds p times in 100: 0 never
+        ' and 100 always.
+        Dim randomValue As Integer = GetRandomNumber(1, 100)
 
         If randomValue <= percentChance Then
             Return True
