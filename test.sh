@@ -10,10 +10,10 @@ if ! dpkg -s $packages > /dev/null 2>&1; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends $packages
 fi
 
-dotnet build 002_AtomicFuryTests/src/AtomicFuryTests.vbproj
+dotnet build AtomicFury.Tests/AtomicFuryTests.vbproj
 
 # The game opens its images, sounds and font relative to the working directory.
-cd 002_AtomicFuryTests/src/bin/Debug/net48
+cd AtomicFury.Tests/bin/Debug/net48
 status=0
 SDL_AUDIODRIVER=dummy nunit-console -nologo AtomicFuryTests.dll || status=$?
 python3 - <<'PY'
