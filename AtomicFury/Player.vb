@@ -1,110 +1,203 @@
-Imports System.Drawing
-Imports SdlDotNet.Graphics
-Imports SdlDotNet.Graphics.Sprites
-
-
 ''' <summary>
-''' Holds one image at three sizes, and all three sprites start at the same position.
+''' Holds one player's cities, command center, inventory and which weapons and defenses are
+''' currently deployed.
 ''' </summary>
-Public Class Avatar
+Public Class Player
+    Public PlayerNumber As Integer
+    Public Avatar As Avatar
+    Public HumanControlled As Boolean = False
+    Public Cities As CityCollection
+    Public CommandCenter As CommandCenter
+    Public Status As PlayerStatus = PlayerStatus.Waiting
+    Public Inventory As Inventory = New Inventory
+    Public DeployedBomber As Bomber = Nothing
+    ''' <summary>
+    ''' Writing this field directly skips the bomber creation done in the BomberDeployed setter.
+    ''' </summary>
+    Public _bomberDeployed As Boolean = False
+    Public Property BomberDeployed() As Boolean
+        Get
+            Return _bomberDeployed
+        End Get
+        Set(ByVal value As Boolean)
+            ' A bomber is created at the command center only on a False to True change and only if
+            ' none exists, so redeploying reuses the old one.
+            If _bomberDeployed = False And value = True Then
+                If DeployedBomber Is Nothing Then
+                    DeployedBomber = New Bomber(CommandCenter.Position, Me)
+                End If
+            End If
+            _bomberDeployed = value
+        End Set
+    End Property
 
-    Public Name As String = ""
-    Public LargeSprite As Sprite
-    Public MediumSprite As Sprite
-    Public SmallSprite As Sprite
 
-    Public Sub New(ByVal name As String, ByVal imageLocation As String, ByVal position As Point)
+    Private _missileDeployed As MissileAndWarheadTypes = MissileAndWarheadTypes.None
+    Public Property MissileDeployed() As MissileAndWarheadTypes
+        Get
+            Return _missileDeployed
+        End Get
+        Set(ByVal value As MissileAndWarheadTypes)
+            _missileDeployed = value
+            ' Any type other than None sets the command center flag to True.
+            If value = MissileAndWarheadTypes.None Then
+                CommandCenter.MissileDeployed = False
+            Else
+                CommandCenter.MissileDeployed = True
+            End If
+        End Set
+    End Property
 
-        Me.Name = name
-        Dim surface As New Surface(imageLocation)
-        Me.LargeSprite = New Sprite(surface, position)
-        ' Scale factors are 0.25 and 0.55, so a 200-pixel-wide image gives 50 and 110 pixels. The
-        ' large sprite uses the loaded surface unscaled.
-        Me.SmallSprite = New Sprite(surface.CreateScaledSurface(0.25, 0.25, True), position)
-        Me.MediumSprite = New Sprite(surface.CreateScaledSurface(0.55, 0.55, True), position)
-
-    End Sub
-
-    Public Sub DrawLarge(ByRef display As Surface)
-        display.Blit(LargeSprite)
-    End Sub
-
-    Public Sub DrawLarge(ByRef display As Surface, ByVal position As Point)
-        display.Blit(LargeSprite, position)
-    End Sub
-
-    Public Sub DrawMedium(ByRef display As Surface)
-        display.Blit(MediumSprite)
-    End Sub
-
-    Public Sub DrawMedium(ByRef display As Surface, ByVal position As Point)
-        display.Blit(MediumSprite, position)
-    End Sub
-
-    Public Sub DrawSmall(ByRef display As Surface)
-        display.Blit(SmallSprite)
-    End Sub
-
-    Public Sub DrawSmall(ByRef display As Surface, ByVal position As Point)
-        display.Blit(SmallSprite, position)
-    End Sub
+    Private _antiMissileDeployed As Boolean
+    Public Property AntiMissileDeployed() As Boolean
+        Get
+            Return _antiMissileDeployed
+        End Get
+        Set(ByVal value As Boolean)
+            _antiMissileDeployed = value
+            CommandCenter.AntiMissileDeployed = value
+        End Set
+    End Property
+    Private _antiAircraftDeployed As Boolean
+    Public Property AntiAircraftDeployed() As Boolean
+        Get
+            Return _antiAircraftDeployed
+        End Get
+        Set(ByVal value As Boolean)
+            _antiAircraftDeployed = value
+            CommandCenter.AntiAircraftDeployed = value
+        End Set
+    End Property
 
     ''' <summary>
-    ''' Disposes all three sprites, so this avatar must not be drawn afterwards.
+    ''' A player counts as dead only once every one of their cities is destroyed.
     ''' </summary>
-    Public Sub Dispose()
-        Me.LargeSprite.Dispose()
-        Me.MediumSprite.Dispose()
-        Me.SmallSprite.Dispose()
+    Public Function CheckIfDead() As Boolean
+        Return Cities.AllCitiesDestroyed()
+    End Function
+    Public Sub New(ByVal playerNumber As Integer)
+        Me.PlayerNumber = playerNumber
+        ' Cities and command center come from factories keyed by player number, so the number must
+        ' be set before these calls.
+        Cities = PlayerCitiesFactory.GetCitiesForPlayerNumber(playerNumber)
+        CommandCenter = PlayerCommandCenterFactory.getCommandCenterForPlayerNumber(playerNumber)
     End Sub
 
-End Class
-
-
-''' <summary>
-''' Per-player counts. Missiles and warheads are kept separately, and a launch takes one from each.
-''' </summary>
-Public Class Inventory
-
-    Public SmallMissiles As Integer = 0
-    Public MediumMissiles As Integer = 0
-    Public LargeMissiles As Integer = 0
-    Public ExtraLargeMissiles As Integer = 0
-
-    Public SmallWarheads As Integer = 0
-    Public MediumWarheads As Integer = 0
-    Public LargeWarheads As Integer = 0
-    Public ExtraLargeWarheads As Integer = 0
-
-    Public AntiMissile As Integer = 0
-    Public AntiAircraft As Integer = 0
-    Public Bombers As Integer = 0
+    Public Function CanDeployBomber() As Boolean
+        If Inventory.Bombers > 0 Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanLaunchMissile() As Boolean
+        ' True if the deployed missile can carry any warhead still in stock.
+        If CanFireExtraLargeWarhead() Or CanFireLargeWarhead() Or CanFireMediumWarhead() Or CanFireSmallWarhead() Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanBomb() As Boolean
+        ' Needs a deployed bomber and at least one small, medium or large warhead; extra-large
+        ' warheads do not count.
+        If (BomberDeployed And (Inventory.SmallWarheads > 0 Or Inventory.MediumWarheads > 0 Or Inventory.LargeWarheads > 0)) Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanDeployWeapon() As Boolean
+        If Inventory.HasWeaponsToDeploy Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanDeployDefense() As Boolean
+        If Inventory.HasDefensesToDeploy Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanFireSmallWarhead() As Boolean
+        ' A missile carries a warhead of its own size or smaller, so a small warhead fits any
+        ' deployed missile.
+        If Inventory.SmallWarheads > 0 And (MissileDeployed = MissileAndWarheadTypes.Small Or MissileDeployed = MissileAndWarheadTypes.Medium Or MissileDeployed = MissileAndWarheadTypes.Large Or MissileDeployed = MissileAndWarheadTypes.ExtraLarge) Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanFireMediumWarhead() As Boolean
+        If Inventory.MediumWarheads > 0 And (MissileDeployed = MissileAndWarheadTypes.Medium Or MissileDeployed = MissileAndWarheadTypes.Large Or MissileDeployed = MissileAndWarheadTypes.ExtraLarge) Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanFireLargeWarhead() As Boolean
+        If Inventory.LargeWarheads > 0 And (MissileDeployed = MissileAndWarheadTypes.Large Or MissileDeployed = MissileAndWarheadTypes.ExtraLarge) Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+    Public Function CanFireExtraLargeWarhead() As Boolean
+        If Inventory.ExtraLargeWarheads > 0 And MissileDeployed = MissileAndWarheadTypes.ExtraLarge Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
 
     ''' <summary>
-    ''' Counts missiles and bombers only. Warheads and defences never make this true.
+    ''' Picks the largest warhead the deployed missile can carry. With a Large missile deployed and
+    ''' only small warheads left, this returns Small.
     ''' </summary>
-    Public Function HasWeaponsToDeploy() As Boolean
-        If SmallMissiles > 0 Or MediumMissiles > 0 Or LargeMissiles > 0 Or ExtraLargeMissiles > 0 Or Bombers > 0 Then
-            Return True
+    Public Function BestAvailableWarheadToLaunch() As MissileAndWarheadTypes
+        If CanFireExtraLargeWarhead = True Then
+            Return MissileAndWarheadTypes.ExtraLarge
+        ElseIf CanFireLargeWarhead = True Then
+            Return MissileAndWarheadTypes.Large
+        ElseIf CanFireMediumWarhead = True Then
+            Return MissileAndWarheadTypes.Medium
+        ElseIf CanFireSmallWarhead = True Then
+            Return MissileAndWarheadTypes.Small
         Else
-            Return False
+            Return MissileAndWarheadTypes.None
         End If
     End Function
-
-    Public Function HasWarheads() As Boolean
-        If SmallWarheads > 0 Or MediumWarheads > 0 Or LargeWarheads > 0 Or ExtraLargeWarheads > 0 Then
-            Return True
+    ''' <summary>
+    ''' Counts the warheads that CanBomb counts, whatever missile is deployed; the checks stop at
+    ''' Large, so ExtraLarge is never returned.
+    ''' </summary>
+    Public Function BestAvailableWarheadToBomb() As MissileAndWarheadTypes
+        If Inventory.LargeWarheads > 0 Then
+            Return MissileAndWarheadTypes.Large
+        ElseIf Inventory.MediumWarheads > 0 Then
+            Return MissileAndWarheadTypes.Medium
+        ElseIf Inventory.SmallWarheads > 0 Then
+            Return MissileAndWarheadTypes.Small
         Else
-            Return False
+            Return MissileAndWarheadTypes.None
         End If
     End Function
-
-    Public Function HasDefensesToDeploy() As Boolean
-        If AntiAircraft > 0 Or AntiMissile > 0 Then
-            Return True
+    ''' <summary>
+    ''' Picks the largest missile in stock without looking at warhead counts.
+    ''' </summary>
+    Public Function BestAvailableMissileToDeploy() As MissileAndWarheadTypes
+        If Inventory.ExtraLargeMissiles > 0 Then
+            Return MissileAndWarheadTypes.ExtraLarge
+        ElseIf Inventory.LargeMissiles > 0 Then
+            Return MissileAndWarheadTypes.Large
+        ElseIf Inventory.MediumMissiles > 0 Then
+            Return MissileAndWarheadTypes.Medium
+        ElseIf Inventory.SmallMissiles > 0 Then
+            Return MissileAndWarheadTypes.Small
         Else
-            Return False
+            Return MissileAndWarheadTypes.None
         End If
     End Function
-
 End Class
