@@ -51,9 +51,9 @@ Public Class DeployWeaponMenu
     End Sub
 
     Public Sub Draw(ByRef display As Surface) Implements IMenu.Draw
-        For Each TextSprite As Sprite In Me.AllSprites.Values
+        For Each sprite As Sprite In Me.AllSprites.Values
 
-            display.Blit(TextSprite)
+            display.Blit(sprite)
 
         Next
     End Sub
@@ -84,15 +84,15 @@ Public Class DeployWeaponMenu
 
     Public Sub HandleMouseMotion(ByVal sender As Object, ByVal e As SdlDotNet.Input.MouseMotionEventArgs) Implements IMenu.HandleMouseMotion
 
-        For Each TextSprite As TextSprite In Me.AllSprites.Values
+        For Each sprite As TextSprite In Me.AllSprites.Values
 
-            If TextSprite.Visible Then
+            If sprite.Visible Then
 
-                If TextSprite.IntersectsWith(e.Position) Then
+                If sprite.IntersectsWith(e.Position) Then
 
-                    TextSprite.Color = Color.Red
+                    sprite.Color = Color.Red
                 Else
-                    TextSprite.Color = Color.White
+                    sprite.Color = Color.White
                 End If
             End If
         Next

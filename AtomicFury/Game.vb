@@ -339,7 +339,7 @@ Partial Public Class Game
         GameplayScreen.AddTextToInformationWindow("Missile destroyed by anti-missile!")
     End Sub
 
-    Public Sub LaunchMissile(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCIty As City, ByRef targetPlayer As Player)
+    Public Sub LaunchMissile(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCity As City, ByRef targetPlayer As Player)
 
         ' The warhead is charged by the type passed in, while the missile is charged by the type
         ' previously armed in MissileDeployed.
@@ -360,7 +360,7 @@ Partial Public Class Game
         Dim damage As Integer = WarheadDamageProvider.CalculateDamage(warheadType)
 
         ' Damage is rolled now and carried by the missile, so the later hit lands with this value.
-        GameplayScreen.CreateMissile(player.CommandCenter.Position, targetCIty, targetPlayer, damage)
+        GameplayScreen.CreateMissile(player.CommandCenter.Position, targetCity, targetPlayer, damage)
 
         player.MissileDeployed = MissileAndWarheadTypes.None
         GameplayScreen.AddCurrentPlayerMessageToInformation("has fired!.")
@@ -368,7 +368,7 @@ Partial Public Class Game
 
     End Sub
 
-    Public Sub Bomb(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCIty As City, ByRef targetPlayer As Player)
+    Public Sub Bomb(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCity As City, ByRef targetPlayer As Player)
 
         Me.UsedWarhead(player, warheadType)
 
@@ -376,7 +376,7 @@ Partial Public Class Game
 
         ' DeployedBomber must already be set. Only a warhead is consumed, and the bomber stays in
         ' inventory.
-        player.DeployedBomber.BombTarget(targetPlayer, targetCIty, damage)
+        player.DeployedBomber.BombTarget(targetPlayer, targetCity, damage)
         GameplayScreen.AddCurrentPlayerMessageToInformation("is bombing!")
         Me.EndTurn()
 

@@ -9,14 +9,14 @@ Imports SdlDotNet.Graphics.Sprites
 Public Class Gameplay
     Implements IScreen
 
-#Region "Compatibility Layer"
+#Region "Events"
     Public Event Build(ByRef player As Player)
     Public Event Propaganda(ByRef player As Player, ByRef targetCity As City, ByRef targetPlayer As Player)
     Public Event DeployMissile(ByRef player As Player, ByVal type As MissileAndWarheadTypes)
     Public Event DeployBomber(ByRef player As Player)
     Public Event DeployAntiAircraft(ByRef player As Player)
     Public Event DeployAntiMissile(ByRef player As Player)
-    Public Event LaunchMissile(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCIty As City, ByRef targetPlayer As Player)
+    Public Event LaunchMissile(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCity As City, ByRef targetPlayer As Player)
     Public Event Bomb(ByRef player As Player, ByVal warheadType As MissileAndWarheadTypes, ByRef targetCity As City, ByRef targetPlayer As Player)
     Public Event MissileDestroyedByAntiMissile(ByRef defendingPlayer As Player)
 
@@ -168,29 +168,29 @@ Public Class Gameplay
         InventoryDisplay.ShowInventory(CurrentPlayer.Inventory)
     End Sub
     Public Sub CreateMissile(ByVal startPosition As Point, ByVal targetCity As City, ByRef targetPlayer As Player, ByVal amountOfDamageToDo As Integer)
-        Dim asMissile As New Missile(startPosition, targetPlayer, targetCity, amountOfDamageToDo)
+        Dim missile As New Missile(startPosition, targetPlayer, targetCity, amountOfDamageToDo)
         ' These handlers cover the missile's whole life. It leaves the list when finished, spawns
         ' a nuclear explosion where it explodes, reports a dud, and forwards anti-missile kills.
-        AddHandler asMissile.NoLongerInUse, AddressOf RemoveTemporaryEntity
-        AddHandler asMissile.Explosion, AddressOf CreateNuclearExplosion
-        AddHandler asMissile.MissileWasADud, AddressOf MissileWasADud
-        AddHandler asMissile.MissileDestroyedByAntiMissile, AddressOf MissileDestroyedByAntiMissileDefense
-        Me.TemporaryDrawableEntities.Add(asMissile)
+        AddHandler missile.NoLongerInUse, AddressOf RemoveTemporaryEntity
+        AddHandler missile.Explosion, AddressOf CreateNuclearExplosion
+        AddHandler missile.MissileWasADud, AddressOf MissileWasADud
+        AddHandler missile.MissileDestroyedByAntiMissile, AddressOf MissileDestroyedByAntiMissileDefense
+        Me.TemporaryDrawableEntities.Add(missile)
     End Sub
     Public Sub CreatePlayerMigration(ByRef startCity As City, ByVal destinationCity As City, ByVal numberOfPeople As Integer)
-        Dim asPopulationMigration As New PopulationMigration(startCity, destinationCity, numberOfPeople)
-        AddHandler asPopulationMigration.NoLongerInUse, AddressOf RemoveTemporaryEntity
-        Me.TemporaryDrawableEntities.Add(asPopulationMigration)
+        Dim migration As New PopulationMigration(startCity, destinationCity, numberOfPeople)
+        AddHandler migration.NoLongerInUse, AddressOf RemoveTemporaryEntity
+        Me.TemporaryDrawableEntities.Add(migration)
     End Sub
     Public Sub CreateNuclearExplosion(ByVal position As Point)
-        Dim asExplosion As New NuclearExplosion(position)
-        AddHandler asExplosion.NoLongerInUse, AddressOf RemoveTemporaryEntity
-        Me.TemporaryDrawableEntities.Add(asExplosion)
+        Dim explosion As New NuclearExplosion(position)
+        AddHandler explosion.NoLongerInUse, AddressOf RemoveTemporaryEntity
+        Me.TemporaryDrawableEntities.Add(explosion)
     End Sub
     Public Sub CreateExplosion(ByVal position As Point)
-        Dim asExplosion As New Explosion(position)
-        AddHandler asExplosion.NoLongerInUse, AddressOf RemoveTemporaryEntity
-        Me.TemporaryDrawableEntities.Add(asExplosion)
+        Dim explosion As New Explosion(position)
+        AddHandler explosion.NoLongerInUse, AddressOf RemoveTemporaryEntity
+        Me.TemporaryDrawableEntities.Add(explosion)
     End Sub
 #End Region
 

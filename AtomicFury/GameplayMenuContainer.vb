@@ -72,7 +72,7 @@ Public Class GameplayMenuContainer
       CurrentMenu = BombMenu
    End Sub
 
-   Private Sub StartMenu_ClickedAttackButton() Handles StartMenu.ClickedLaunchMissileButton
+   Private Sub StartMenu_ClickedLaunchMissileButton() Handles StartMenu.ClickedLaunchMissileButton
       CurrentMenu = LaunchMissileMenu
    End Sub
 
@@ -116,7 +116,7 @@ Public Class GameplayMenuContainer
       CurrentMenu = StartMenu
    End Sub
 
-   Private Sub AttackMenu_ClickedCancelButton() Handles LaunchMissileMenu.ClickedCancelButton
+   Private Sub LaunchMissileMenu_ClickedCancelButton() Handles LaunchMissileMenu.ClickedCancelButton
       CurrentMenu = StartMenu
    End Sub
 
@@ -128,7 +128,7 @@ Public Class GameplayMenuContainer
       RaiseEvent ClickedDeployMissile(missileType)
    End Sub
 
-   Private Sub AttackMenu_ClickedWarheadButton(ByVal warheadType As MissileAndWarheadTypes) Handles LaunchMissileMenu.ClickedWarheadButton
+   Private Sub LaunchMissileMenu_ClickedWarheadButton(ByVal warheadType As MissileAndWarheadTypes) Handles LaunchMissileMenu.ClickedWarheadButton
       RaiseEvent ClickedLaunchMissile(warheadType)
    End Sub
 

@@ -13,8 +13,8 @@ Public Class MultilineMessageBox
     Dim InactiveLineFont As SdlDotNet.Graphics.Font = FontFactory.PlainSmall
     Dim ActiveLineFont As SdlDotNet.Graphics.Font = FontFactory.BoldSmall
     Public Sub New(ByVal position As Point)
-        For numberOfLines = 0 To TextSprites.Length - 1
-            Me.TextSprites(numberOfLines) = New TextSprite("", InactiveLineFont, Color.White, True, New Point(position.X, position.Y + (numberOfLines * 20)))
+        For lineIndex = 0 To TextSprites.Length - 1
+            Me.TextSprites(lineIndex) = New TextSprite("", InactiveLineFont, Color.White, True, New Point(position.X, position.Y + (lineIndex * 20)))
         Next
         Me.TextSprites(4).Font = ActiveLineFont
         ClearText()
