@@ -135,7 +135,7 @@ Public Class CharacterSelect
 
     End Sub
     Public Sub HandleMouseButtonUp(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Implements IScreen.HandleMouseButtonUp
-        Dim clickPoint As Point = New Point(CInt(e.X), CInt(e.Y))
+        Dim clickPoint As Point = New Point(e.X, e.Y)
         ' The start sprite is tested first, so a click inside it never toggles the cell beneath.
         If Me.ClickToStartSprite.IntersectsWith(clickPoint) Then
             ' Start only with exactly five selections; AssignAvatarsToPlayers fills Players(0) to

@@ -8,13 +8,11 @@ Imports SdlDotNet.Graphics
 Public Class FontFactory
 
     Public Shared Function PlainExtraSmall() As Font
-        Dim font As New Font("resources\fonts\Tuffy.ttf", 10)
-        Return font
+        Return New Font("resources\fonts\Tuffy.ttf", 10)
     End Function
 
     Public Shared Function PlainSmall() As Font
-        Dim font As New Font("resources\fonts\Tuffy.ttf", 12)
-        Return font
+        Return New Font("resources\fonts\Tuffy.ttf", 12)
     End Function
 
     Public Shared Function BoldSmall() As Font
@@ -24,8 +22,7 @@ Public Class FontFactory
     End Function
 
     Public Shared Function Plain16pt() As Font
-        Dim font As New Font("resources\fonts\Tuffy.ttf", 16)
-        Return font
+        Return New Font("resources\fonts\Tuffy.ttf", 16)
     End Function
 
 End Class

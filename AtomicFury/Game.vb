@@ -192,8 +192,8 @@ Partial Public Class Game
     ''' </remarks>
     Private Sub PreLoadRequiredItems()
         ' Only the side effect matters here. Calling Instance constructs CommonSurfaces and loads
-        ' every frame, and the local is never read.
-        Dim initializedDontMatter As CommonSurfaces = CommonSurfaces.Instance
+        ' every frame.
+        CommonSurfaces.Instance()
     End Sub
 
     ''' <summary>

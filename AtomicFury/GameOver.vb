@@ -70,7 +70,7 @@ Public Class GameOver
         Me.NewGameButton = New SdlDotNet.Graphics.Sprites.AnimatedSprite(buttonContainer, New Point(580, 485))
         Me.NewGameButton.Animate = False
 
-        Me.MessageFont = New SdlDotNet.Graphics.Font("resources\fonts\Tuffy.ttf", 16)
+        Me.MessageFont = FontFactory.Plain16pt()
         Me.WinnerMessage = New TextSprite("", Me.MessageFont, Color.White, True, New Point(200, 30))
 
         ' GameWasATie must be settled before this runs. In the non-tie branch WinningPlayer must
